@@ -64,7 +64,7 @@ Public Class UnitStandIn
         LinkName = Path.GetFullPath(portName)
         File.Delete(LinkName)
         If symlink(slavePath, LinkName) <> 0 Then Throw New IOException("cannot link " & LinkName)
-        Erase_Memory()
+        EraseMemory()
     End Sub
 
     Public Sub Serve()
@@ -83,7 +83,7 @@ Public Class UnitStandIn
         Loop
     End Sub
 
-    Private Sub Erase_Memory()
+    Private Sub EraseMemory()
         For i As Integer = 0 To Memory.Length - 1
             Memory(i) = &HFF
         Next
@@ -98,7 +98,7 @@ Public Class UnitStandIn
             Case "AL~SDCONNECT"
                 Return "CT"
             Case "AL~SDCMB_BLOCK_ERASE"
-                Erase_Memory()
+                EraseMemory()
                 Return "OK"
             Case "AL~SDWRITE"
                 Binary = True
