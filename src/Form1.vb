@@ -973,6 +973,8 @@ ErrorTrapped:
         Call TextBox_Frame_border_init()
         Exit Sub
 READ_OVER_SIZE:
+        FileClose(FileCont)
+        Me.Cursor = System.Windows.Forms.Cursors.Default
         Call SoundFileAll_Init()
         Call ProgMemoryBerState_Init()
         Call TextBox_Frame_border_init()
@@ -2022,6 +2024,8 @@ ErrorTrapped:
         FileClose(FileCont)
         Exit Sub
 READ_OVER_SIZE:
+        FileClose(FileCont)
+        Me.Cursor = System.Windows.Forms.Cursors.Default
         Call SoundFileAll_Init()
         Call ProgMemoryBerState_Init()
         MessageBox.Show("ファイルサイズがオーバーしています。", "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)

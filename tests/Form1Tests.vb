@@ -168,11 +168,16 @@ Public Class Form1Tests
         Assert.Equal("", Box("txtSound001").Text)
 
         Dim oneSound As String = Header.Replace("3101003310000", "3101001310000")
-        Dim messages = FileMenu(SoundFile("a", Data(16, 0), oneSound), SoundFile("b", Data(16, 0), oneSound))
+        Dim refused As String = SoundFile("b", Data(16, 0), oneSound)
+        Dim messages = FileMenu(SoundFile("a", Data(16, 0), oneSound), refused)
         Assert.Equal({"ファイルサイズがオーバーしています。"}, messages)
         Assert.Equal("", Box("txtSound001").Text)
         Assert.Equal("0", Box("txtMemoryNow").Text)
         Assert.Equal(0S, CShort(Field("SoundSetNumber")))
+
+        Assert.Empty(FileMenu(refused))
+        Assert.Equal("b", Box("txtSound001").Text)
+        Assert.Equal("10", Box("txtMemoryNow").Text)
     End Sub
 
     <Fact>
@@ -199,6 +204,15 @@ Public Class Form1Tests
         FileMenu(file)
         Assert.Equal({"ファイルが選択されています。"}, Answering(Sub() Drop("txtSound001", file)))
         Assert.Equal(1S, CShort(Field("SoundSetNumber")))
+
+        CType(Box("Button1"), Button).PerformClick()
+        Dim oneSound As String = Header.Replace("3101003310000", "3101001310000")
+        Dim refused As String = SoundFile("b", Data(16, 0), oneSound)
+        Drop("txtSound001", SoundFile("a", Data(16, 0), oneSound))
+        Assert.Equal({"ファイルサイズがオーバーしています。"}, Answering(Sub() Drop("txtSound002", refused)))
+        Drop("txtSound001", refused)
+        Assert.Equal("b", Box("txtSound001").Text)
+        Assert.Equal("10", Box("txtMemoryNow").Text)
     End Sub
 
     <Fact>
