@@ -70,7 +70,7 @@ Public Class Form1
     '                       
     Dim SoundReadData(SOUND_MAX_SIZE - 1) As Byte       '読み込み時 音声データ
     Dim SoundReadState(SOUND_STATE_BIT - 1) As Byte     '書き込み用付随情報
-    Dim SoundWriteData(SOUND_MAX_SIZE_DE - 1) As Byte  '書き込み時 音声データ
+    Dim SoundWriteData(SOUND_MAX_SIZE - 1) As Byte  '書き込み時 音声データ
     Dim SoundFileState(SOUND_NUMBER - 1, SOUND_STATE_BIT - 1) As Byte      '読み込み時付随情報
     Dim SoundUnitState(SOUND_NUMBER - 1, SOUND_STATE_BIT - 1) As Byte      '書き込み時付随情報
 
@@ -224,10 +224,11 @@ Public Class Form1
         SetBaudRat(115200)
         OutBuffStr = ""
 
-        ' The answer is expected from offset CmdVal.Length + 3, and at least CmdVal.Length + 6
-        ' bytes must arrive. For "AL~WHO" that is offset 9 and 12 bytes.
+        ' The answer is expected from offset CmdVal.Length + 3, and at least CmdVal.Length + 15
+        ' bytes must arrive, room for the 12-byte model answer. For "AL~WHO" that is offset 9 and
+        ' 21 bytes.
         SendBuffSize = CmdVal.Length + 3
-        RcvBuffSize = CmdVal.Length + 6
+        RcvBuffSize = CmdVal.Length + 15
 
         OutBuffStr = CmdVal & Chr(&HD)
 
@@ -424,7 +425,7 @@ READY_EXIT:
         End If
 
         'ROOPR->温度
-        If ((InBuff(intTopSuffix) = Asc("L") Or Asc("B")) _
+        If ((InBuff(intTopSuffix) = Asc("L") Or InBuff(intTopSuffix) = Asc("B")) _
             And (InBuff(intTopSuffix + 1) = Asc("0") _
             Or InBuff(intTopSuffix + 1) = Asc("1")) _
             And (InBuff(intTopSuffix + 2) = Asc("0") _
@@ -445,7 +446,7 @@ READY_EXIT:
         End If
 
         'ROOPR->温度
-        If ((InBuff(intTopSuffix) = Asc("L") Or Asc("B")) _
+        If ((InBuff(intTopSuffix) = Asc("L") Or InBuff(intTopSuffix) = Asc("B")) _
             And (InBuff(intTopSuffix + 1) = Asc("1") _
             Or InBuff(intTopSuffix + 1) = Asc("2")) _
             And (InBuff(intTopSuffix + 2) = Asc("0") _
@@ -466,7 +467,7 @@ READY_EXIT:
             Return RfOKorNG
         End If
 
-        If ((InBuff(intTopSuffix) = Asc("O") Or Asc("0") Or Asc("1") Or Asc("2") Or Asc("3") Or Asc("4") Or Asc("5")) _
+        If ((InBuff(intTopSuffix) = Asc("O") Or InBuff(intTopSuffix) = Asc("0") Or InBuff(intTopSuffix) = Asc("1") Or InBuff(intTopSuffix) = Asc("2") Or InBuff(intTopSuffix) = Asc("3") Or InBuff(intTopSuffix) = Asc("4") Or InBuff(intTopSuffix) = Asc("5")) _
             And (InBuff(intTopSuffix + 1) = Asc("F") _
             Or InBuff(intTopSuffix + 1) = Asc("0") _
             Or InBuff(intTopSuffix + 1) = Asc("1") _
@@ -488,7 +489,7 @@ READY_EXIT:
             Return RfOKorNG
         End If
 
-        If ((InBuff(intTopSuffix) = Asc("O") Or Asc("0") Or Asc("1") Or Asc("2") Or Asc("3") Or Asc("4") Or Asc("5") Or Asc("6") Or Asc("7") Or Asc("8") Or Asc("9")) _
+        If ((InBuff(intTopSuffix) = Asc("O") Or InBuff(intTopSuffix) = Asc("0") Or InBuff(intTopSuffix) = Asc("1") Or InBuff(intTopSuffix) = Asc("2") Or InBuff(intTopSuffix) = Asc("3") Or InBuff(intTopSuffix) = Asc("4") Or InBuff(intTopSuffix) = Asc("5") Or InBuff(intTopSuffix) = Asc("6") Or InBuff(intTopSuffix) = Asc("7") Or InBuff(intTopSuffix) = Asc("8") Or InBuff(intTopSuffix) = Asc("9")) _
             And (InBuff(intTopSuffix + 1) = Asc("F") _
             Or InBuff(intTopSuffix + 1) = Asc("0") _
             Or InBuff(intTopSuffix + 1) = Asc("1") _
@@ -881,8 +882,9 @@ FUNC_EXIT:
         Loop Until icou >= SOUND_CMB_LIMIT_NUMBER
 
 
-        ' From here, a runtime error closes file numbers 1 to 3 and restores the cursor.
-        On Error GoTo ErrorTrapped1  ''エラートラップ
+        ' From here, a runtime error discards what was loaded as a bad file does, then closes file
+        ' numbers 1 to 3 and restores the cursor.
+        On Error GoTo READ_DATA_ERR  ''エラートラップ
         '//１つ目のデータは最初にチェックかけるように
         FrameCount = 0
         Do
@@ -980,7 +982,7 @@ READ_OVER_SIZE:
         Call TextBox_Frame_border_init()
         MessageBox.Show("ファイルサイズがオーバーしています。", "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Exit Sub
-' SoundCombFile is False only when the first line wasn't a section header, which picks the
+' SoundCombFile is False when the first line wasn't a section header, which picks the
 ' message. With no Exit, this falls through to ErrorTrapped1.
 READ_DATA_ERR:
         FileClose(FileCont)
@@ -2022,7 +2024,7 @@ FUNC_EXIT:
         Exit Sub
 ErrorTrapped:
         FileClose(FileCont)
-        Exit Sub
+        GoTo READ_DATA_ERR
 READ_OVER_SIZE:
         FileClose(FileCont)
         Me.Cursor = System.Windows.Forms.Cursors.Default
