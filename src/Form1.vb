@@ -723,7 +723,7 @@ READY_EXIT:
         If Me.SoundVerCheck <> SOUND_SEL Then
         Else
             'AL~WHO
-            RfUnitCmd1 = Uart_SetItem(0, 0)
+            RfUnitCmd1 = Uart_SetItem(0, UART_WRITE)
             ' OpenPort closes an already open port first, so this nested call reopens the port and
             ' leaves it closed on return.
             value = SetRfUnitCmd(RfUnitCmd1, True)
@@ -1427,7 +1427,7 @@ Sect_rf_Unit_off:
     ''' </summary>
     Private Function SoundModelCheck() As Short
         '機種名確認
-        SoundVerCheck = 1
+        SoundVerCheck = SOUND_SEL
         ' CStr turns the Short result into text, so "0" stands for RF_VAL_OK.
         Select Case CStr(WriteRoutine())
             Case "0"
