@@ -155,7 +155,6 @@ Public Class Form1
         Dim mc As ManagementClass
         Dim mo As ManagementObject
         Dim SerialPortName2 As String
-        Dim mc1 As ManagementClass
         '[COM] 入力文字列
         COM_Set.DropDownStyle = ComboBoxStyle.DropDownList
         COM_Set.FlatStyle = FlatStyle.Flat
@@ -1091,19 +1090,16 @@ ErrorTrapped1:
     ''' value, leaving the stored values untouched.
     ''' </summary>
     Private Function SetSoundSection(ByVal strLine As String) As Short
-        Dim ArrayData As Long
         Dim SetSound As Integer                 '個数
         Dim SoundSize As Integer               '全体サイズ
         Dim FlashSize As Integer               'データサイズ
         Dim StateSize As Integer               '付与情報サイズ
-        Dim sk As String
 
 
         ' For combined files the layout is six hex digits of total size, one of sound count and
         ' six of data size. "3101001310000" gives total 0x310100, one sound and data 0x310000. Val
         ' stops at the first non-hex character and yields 0 when there is none, which the range
         ' checks reject.
-        sk = "&H" & Mid(strLine, 1, 6)
         '全体サイズ
         SoundSize = CInt(Val("&H" & Mid(strLine, 1, 6)))
         ' Both file readers set SoundCombFile to True before calling, so from them the one-digit
