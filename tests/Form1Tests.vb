@@ -11,6 +11,8 @@ Public Class Form1Tests
     Implements IDisposable
 
     Private Const Header As String = "Al_Voice_Section_3101003310000_MN_DKPN01_"
+    ' The same header declaring one sound, so a second file is refused.
+    Private Const OneSoundHeader As String = "Al_Voice_Section_3101001310000_MN_DKPN01_"
     Private ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
     Private Form As Form1
 
@@ -167,9 +169,8 @@ Public Class Form1Tests
         Assert.Equal({"ファイル型式が間違っています。"}, FileMenu(wrongForm))
         Assert.Equal("", Box("txtSound001").Text)
 
-        Dim oneSound As String = Header.Replace("3101003310000", "3101001310000")
-        Dim refused As String = SoundFile("b", Data(16, 0), oneSound)
-        Dim messages = FileMenu(SoundFile("a", Data(16, 0), oneSound), refused)
+        Dim refused As String = SoundFile("b", Data(16, 0), OneSoundHeader)
+        Dim messages = FileMenu(SoundFile("a", Data(16, 0), OneSoundHeader), refused)
         Assert.Equal({"ファイルサイズがオーバーしています。"}, messages)
         Assert.Equal("", Box("txtSound001").Text)
         Assert.Equal("0", Box("txtMemoryNow").Text)
@@ -206,9 +207,8 @@ Public Class Form1Tests
         Assert.Equal(1S, CShort(Field("SoundSetNumber")))
 
         CType(Box("Button1"), Button).PerformClick()
-        Dim oneSound As String = Header.Replace("3101003310000", "3101001310000")
-        Dim refused As String = SoundFile("b", Data(16, 0), oneSound)
-        Drop("txtSound001", SoundFile("a", Data(16, 0), oneSound))
+        Dim refused As String = SoundFile("b", Data(16, 0), OneSoundHeader)
+        Drop("txtSound001", SoundFile("a", Data(16, 0), OneSoundHeader))
         Assert.Equal({"ファイルサイズがオーバーしています。"}, Answering(Sub() Drop("txtSound002", refused)))
         Drop("txtSound001", refused)
         Assert.Equal("b", Box("txtSound001").Text)
